@@ -342,4 +342,113 @@ Partial Public Class FileSearchForm
 
     End Function
 
+    '-----------------------------------------------------------------------------
+    'Scan state, window events and result helpers
+    '-----------------------------------------------------------------------------
+    ' Each hash maps to its entries joined into one string; a missing hash reads as Nothing.
+    Private FileHashes As New Hashtable
+    Private ScannedCount, DuplicateCount, DuplicateSize, FilteredCount, ProgressCount As Long
+    Private ScanStart As Date
+    Private StopRequested, IsScanning As Boolean
+    Private RootPrefix As String
+    ' Follows each entry of a hash. No Windows path holds it, nor Text934's separator.
+    Private ReadOnly EntrySeparator As String = "*"
+    Private ExcludedHashes As New List(Of String)
+
+    Private Sub FileSearchForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        FormTheme.ShowThemedForm(Me, False, HomePanel, {HomePanel, ReportPanel}, {}, {ResultsListView})
+        FormTheme.AddWindowButtons(Me, True, True)
+        FormTheme.TranslateControls(Me)
+        FormTheme.ApplyThemeColors(Me, {AddLocationButton, AddExcludedButton, ScanButton, StopButton})
+        FormTheme.StatusLine = StatusLabel
+        For Each optionCheck As CheckBox In {ZeroSizeCheck, MinSizeCheck, MaxSizeCheck}
+            optionCheck.Checked = FormTheme.GetOption(optionCheck.Tag) = Strings.StringTable.Text3()
+        Next
+        FormTheme.SelectMenuItem(HomeMenuItem, Me)
+    End Sub
+
+    Private Sub MenuItem_Click(sender As Object, e As EventArgs) Handles HomeMenuItem.Click, ReportMenuItem.Click
+        FormTheme.SelectMenuItem(sender, Me)
+    End Sub
+
+    Private Sub OptionCheck_CheckedChanged(sender As Object, e As EventArgs) Handles ZeroSizeCheck.CheckedChanged, MinSizeCheck.CheckedChanged, MaxSizeCheck.CheckedChanged
+        FormTheme.WriteSetting(Strings.StringTable.Text16(), sender.Tag, If(sender.Checked, Strings.StringTable.Text3(), Strings.StringTable.Text5()))
+    End Sub
+
+    Private Sub AddButton_Click(sender As Object, e As EventArgs) Handles AddLocationButton.Click, AddExcludedButton.Click
+        If FolderDialog.ShowDialog(Me) = DialogResult.OK Then
+            If sender Is AddLocationButton Then
+                LocationsList.Items.Add(FolderDialog.SelectedPath, True)
+            Else
+                ExcludedPathsList.Items.Add(FolderDialog.SelectedPath)
+            End If
+        End If
+    End Sub
+
+    Private Sub ScanButton_Click(sender As Object, e As EventArgs) Handles ScanButton.Click
+        ScanSelectedFolders()
+    End Sub
+
+    Private Sub StopButton_Click(sender As Object, e As EventArgs) Handles StopButton.Click
+        StopRequested = True
+    End Sub
+
+    ''' <summary>
+    ''' Files whose content hash is listed in excluded.txt in the data folder, one a line, are
+    ''' never reported.
+    ''' </summary>
+    Private Sub PrepareScan()
+        RootPrefix = LCase(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile))
+        ExcludedHashes.Clear()
+        Dim listPath As String = FormTheme.Paths.DataFolder & Strings.StringTable.Text64() & "excluded.txt"
+        If FormTheme.FileExists(listPath) Then ExcludedHashes.AddRange(File.ReadAllLines(listPath))
+    End Sub
+
+    Private Function ComputeHashAsync(ByVal filePath As String) As Tasks.Task(Of String)
+        Return Tasks.Task.Run(
+            Function()
+                Try
+                    Using stream As FileStream = File.OpenRead(filePath), hasher As Security.Cryptography.SHA256 = Security.Cryptography.SHA256.Create()
+                        Return BitConverter.ToString(hasher.ComputeHash(stream)).Replace("-", "")
+                    End Using
+                Catch ex As Exception
+                    FormTheme.LogError("ComputeHashAsync", ex.Message)
+                    Return Strings.StringTable.Text5()
+                End Try
+            End Function)
+    End Function
+
+    Private Function FormatAmount(ByVal value As Double) As String
+        Return Format(value, "#,##0")
+    End Function
+
+    Private Sub SaveResults(ByVal resultsPath As String, ByVal table As Hashtable)
+        Dim lines As New List(Of String)
+        For Each fileHash As String In table.Keys
+            lines.Add(fileHash & Strings.StringTable.Text934() & table(fileHash))
+        Next
+        File.WriteAllLines(resultsPath, lines)
+    End Sub
+
+    ''' <summary>
+    ''' One group per hash found more than once; the copies after the first of each group also go
+    ''' into DuplicatesList.
+    ''' </summary>
+    Private Sub ShowResults()
+        ResultsListView.Groups.Clear()
+        For Each fileHash As String In FileHashes.Keys
+            Dim entries As String() = CStr(FileHashes(fileHash)).Split({EntrySeparator}, StringSplitOptions.RemoveEmptyEntries)
+            If entries.Length > 1 Then
+                Dim group As New ListViewGroup(fileHash)
+                ResultsListView.Groups.Add(group)
+                For entryIndex As Integer = 0 To entries.Length - 1
+                    Dim fields As String() = entries(entryIndex).Split({Strings.StringTable.Text934()}, StringSplitOptions.None)
+                    ResultsListView.Items.Add(New ListViewItem({fields(0), FormatAmount(CDbl(fields(1)))}, group))
+                    If entryIndex > 0 Then DuplicatesList.Items.Add(fields(0))
+                Next
+            End If
+        Next
+        StatusLabel.Text = FormatAmount(DuplicateCount) & " / " & FormatAmount(ScannedCount) & " / " & FormatAmount(DuplicateSize)
+    End Sub
+
 End Class

@@ -522,4 +522,69 @@ Partial Module FormTheme
         Next
     End Sub
 
+    ''' <summary>
+    ''' The main window's status line, handed over by the window when it loads.
+    ''' </summary>
+    Public StatusLine As Label
+
+    Private Function LoadImage(ByVal imagePath As String) As Image
+        Try
+            Using stream As New MemoryStream(File.ReadAllBytes(imagePath))
+                Return New Bitmap(Image.FromStream(stream))
+            End Using
+        Catch ex As Exception
+            LogError("LoadImage", ex.Message)
+            Return Nothing
+        End Try
+    End Function
+
+    Private Function ResizeImage(ByVal source As Bitmap, ByVal width As Integer, ByVal height As Integer) As Bitmap
+        Return New Bitmap(source, width, height)
+    End Function
+
+    Public Sub ThemeControl(ByVal target As Control)
+        If TypeOf target Is ListBox Or TypeOf target Is ListView Or TypeOf target Is TextBoxBase Or TypeOf target Is NumericUpDown Then
+            target.BackColor = Colors.ListBack
+            target.ForeColor = Colors.ListFore
+        ElseIf TypeOf target Is Button Then
+            target.BackColor = Colors.ControlBack
+            target.ForeColor = Colors.ControlFore
+        Else
+            target.ForeColor = Colors.TextColor
+        End If
+        target.Font = New Font(Colors.FontName, Colors.FontSize, FontStyle.Regular)
+    End Sub
+
+    Public Sub ShowMessage(ByVal owner As Form, ByVal icon As Image, ByVal picture As Image, ByVal title As String, ByVal text As String, ByVal firstButton As String, ByVal secondButton As String, ByVal modal As Boolean)
+        MessageBox.Show(owner, text, title)
+    End Sub
+
+    ''' <summary>
+    ''' A menu item carries its panel in Tag. The chosen item is highlighted and its panel comes
+    ''' just under the title bar; the other items and themed panels go back as ShowThemedForm left
+    ''' them.
+    ''' </summary>
+    Public Sub SelectMenuItem(ByVal item As Control, ByVal form As Form)
+        For Each panel As Panel In ThemedPanels
+            panel.Top = panel.Height * -1 - 1
+        Next
+        For Each menuItem As Control In form.Controls
+            If TypeOf menuItem.Tag Is Panel Then
+                menuItem.BackColor = Colors.FormBack
+                menuItem.ForeColor = Colors.TextColor
+            End If
+        Next
+        item.BackColor = Colors.HighlightBack
+        item.ForeColor = Colors.HighlightFore
+        CType(item.Tag, Panel).Top = TitleBarHeight + 1
+    End Sub
+
+    Public Sub ClearStatus()
+        StatusLine.Text = StringTable.Text16()
+    End Sub
+
+    Public Function GetOption(ByVal name As String) As String
+        Return ReadSetting(StringTable.Text16(), name, StringTable.Text5())
+    End Function
+
 End Module

@@ -26,11 +26,11 @@ Partial Module FormTheme
         AppState.AppDir = System.IO.Path.GetDirectoryName(System.Windows.Forms.Application.ExecutablePath)
         Try
             AppState.DataRoot = Environment.ExpandEnvironmentVariables(StringTable.Text63())
-            If Not DirectoryExists(AppState.DataRoot) Then
+            If Not FolderExists(AppState.DataRoot) Then
                 MkDir(AppState.DataRoot)
             End If
             AppState.DataDir = Environment.ExpandEnvironmentVariables(StringTable.Text63()) & StringTable.Text64() & SettingsKeys.DataFolder & StringTable.Text65()
-            If Not DirectoryExists(AppState.DataDir) Then
+            If Not FolderExists(AppState.DataDir) Then
                 MkDir(AppState.DataDir)
             End If
         Catch ex As Exception
@@ -228,6 +228,7 @@ Partial Module FormTheme
         LastResponsive = Now
         HangTimer = New Timers.Timer(5000)
         HangTimer.AutoReset = True
+        AddHandler HangTimer.Elapsed, AddressOf OnHangCheck
         HangTimer.Enabled = True
         ' The Run value is rewritten on every start, so a moved executable path is picked up.
         SetStartupRegistration(True)
@@ -730,6 +731,263 @@ Partial Module FormTheme
 
         End If
 
+    End Sub
+
+    Public Delegate Sub RequestProgressHandler(ByVal percent As Integer)
+    Public Delegate Sub RequestDoneHandler(ByVal success As Boolean, ByVal message As String, ByVal detail As String)
+
+    Public ActiveResources As Hashtable
+    Public IsWaiting As Boolean
+    Public ProgressCallback As RequestProgressHandler
+    Public DoneCallback As RequestDoneHandler
+    Public LastResponsive As Date
+    Public HangTimer As Timers.Timer
+    Public FilesMissing As Boolean
+    Private InfoValues As New Hashtable
+
+    Private Sub InitializeState()
+        Paths.DataFolder = AppState.DataDir
+        Paths.ThemesFolder = AppState.AppDir & StringTable.Text64() & "Themes"
+        Paths.WindowStateFolder = AppState.DataDir & StringTable.Text64() & "Windows"
+        Directory.CreateDirectory(Paths.WindowStateFolder)
+        TitleBarHeight = 30
+        ButtonWidth = 45
+    End Sub
+
+    ''' <summary>
+    ''' Settings files are INI files: "[section]" lines, each followed by its "key=value" lines.
+    ''' Returns the index of the key's line, or -1; sectionEnd gets the line after the section's
+    ''' last line, or -1 when the section is missing.
+    ''' </summary>
+    Private Function FindIniKey(ByVal lines As List(Of String), ByVal section As String, ByVal key As String, ByRef sectionEnd As Integer) As Integer
+        Dim inSection As Boolean = False
+        sectionEnd = -1
+        For index As Integer = 0 To lines.Count - 1
+            Dim line As String = lines(index).Trim()
+            If line.StartsWith("[") Then
+                inSection = String.Equals(line, "[" & section & "]", StringComparison.OrdinalIgnoreCase)
+                If inSection Then sectionEnd = index + 1
+            ElseIf inSection And line.Length > 0 Then
+                sectionEnd = index + 1
+                If line.StartsWith(key & "=", StringComparison.OrdinalIgnoreCase) Then Return index
+            End If
+        Next
+        Return -1
+    End Function
+
+    Private Function ReadIniLines(ByVal fileName As String) As List(Of String)
+        If Not FileExists(fileName) Then Return New List(Of String)
+        Return New List(Of String)(File.ReadAllLines(fileName))
+    End Function
+
+    Public Function ReadIniValue(ByVal section As String, ByVal key As String, ByVal fileName As String, ByVal defaultValue As String) As String
+        Dim lines As List(Of String) = ReadIniLines(fileName)
+        Dim index As Integer = FindIniKey(lines, section, key, 0)
+        If index < 0 Then Return defaultValue
+        Return lines(index).Trim().Substring(key.Length + 1)
+    End Function
+
+    Public Sub WriteIniValue(ByVal section As String, ByVal key As String, ByVal value As String, ByVal fileName As String)
+        Dim lines As List(Of String) = ReadIniLines(fileName)
+        Dim sectionEnd As Integer
+        Dim index As Integer = FindIniKey(lines, section, key, sectionEnd)
+        If index >= 0 Then
+            lines(index) = key & "=" & value
+        ElseIf sectionEnd >= 0 Then
+            lines.Insert(sectionEnd, key & "=" & value)
+        Else
+            lines.Add("[" & section & "]")
+            lines.Add(key & "=" & value)
+        End If
+        File.WriteAllLines(fileName, lines)
+    End Sub
+
+    Public Sub DeleteIniValue(ByVal section As String, ByVal key As String, ByVal fileName As String)
+        Dim lines As List(Of String) = ReadIniLines(fileName)
+        Dim index As Integer = FindIniKey(lines, section, key, 0)
+        If index >= 0 Then
+            lines.RemoveAt(index)
+            File.WriteAllLines(fileName, lines)
+        End If
+    End Sub
+
+    Public Function ComputeHash(ByVal text As String) As String
+        Using hasher As Security.Cryptography.SHA256 = Security.Cryptography.SHA256.Create()
+            Return BitConverter.ToString(hasher.ComputeHash(System.Text.Encoding.UTF8.GetBytes(text))).Replace("-", "")
+        End Using
+    End Function
+
+    Public Sub WriteLog(ByVal entry As String, ByVal detail As String)
+        Try
+            File.AppendAllText(AppState.DataDir & StringTable.Text64() & "log.txt", Now.ToString("yyyy-MM-dd HH:mm:ss") & " " & entry & " " & detail & vbCrLf)
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    Public Sub LogError(ByVal entry As String, ByVal detail As String)
+        WriteLog(entry, detail)
+    End Sub
+
+    Private Sub HandleUnhandledException(ByVal sender As Object, ByVal e As UnhandledExceptionEventArgs)
+        WriteLog("UnhandledException", e.ExceptionObject.ToString())
+    End Sub
+
+    Private Sub HandleThreadException(ByVal sender As Object, ByVal e As Threading.ThreadExceptionEventArgs)
+        WriteLog("ThreadException", e.Exception.ToString())
+    End Sub
+
+    Public Function FolderExists(ByVal folderPath As String) As Boolean
+        Return Directory.Exists(folderPath)
+    End Function
+
+    Public Function FileExists(ByVal filePath As String) As Boolean
+        Return File.Exists(filePath)
+    End Function
+
+    Public Function UnixNow() As Long
+        Return DateTimeOffset.UtcNow.ToUnixTimeSeconds()
+    End Function
+
+    Private Sub RemoveTempFile(ByVal filePath As String)
+        Try
+            File.Delete(filePath)
+        Catch ex As Exception
+            WriteLog("RemoveTempFile", ex.Message)
+        End Try
+    End Sub
+
+    Private Function GetInstallStamp(ByVal folderPath As String) As Long
+        Return New DateTimeOffset(Directory.GetCreationTimeUtc(folderPath)).ToUnixTimeSeconds()
+    End Function
+
+    Private Function ReadMachineId() As String
+        Return ComputeHash(Environment.MachineName)
+    End Function
+
+    Private Function ComputeAppKey() As String
+        Return ComputeHash(AppState.AppDir)
+    End Function
+
+    ''' <summary>
+    ''' Reads "key=value" lines. A missing file gives an empty table, so every key shows as it is.
+    ''' </summary>
+    Private Function LoadResourceFile(ByVal filePath As String) As Hashtable
+        Dim resources As New Hashtable
+        Try
+            For Each line As String In File.ReadAllLines(filePath)
+                Dim separator As Integer = line.IndexOf("="c)
+                If separator > 0 Then resources(line.Substring(0, separator)) = line.Substring(separator + 1)
+            Next
+        Catch ex As Exception
+            WriteLog("LoadResourceFile", ex.Message)
+        End Try
+        Return resources
+    End Function
+
+    Public Function Translate(ByVal key As String) As String
+        If ActiveResources IsNot Nothing AndAlso ActiveResources.ContainsKey(key) Then Return ActiveResources(key)
+        Return key
+    End Function
+
+    Private Function FormatNotice(ByVal text As String) As String
+        Return Translate(text)
+    End Function
+
+    Private Function BuildLink(ByVal page As String, ByVal extra As String) As String
+        Return SettingsKeys.ServerAddress & page & "?key=" & Uri.EscapeDataString(AppState.AppKey) & "&machine=" & Uri.EscapeDataString(AppState.MachineId) &
+            "&version=" & B.ProductInfo.Info.Version.Major & "&extra=" & Uri.EscapeDataString(extra)
+    End Function
+
+    Private Sub OpenLink(ByVal url As String)
+        Try
+            Process.Start(url)
+        Catch ex As Exception
+            WriteLog("OpenLink", ex.Message)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Sends the request with the stored info values. Each line of a successful answer is a
+    ''' setting the server hands back, "section,key,value", stored with WriteSetting.
+    ''' </summary>
+    Private Sub StartRequest(ByVal target As String, ByVal data As String)
+        Dim url As String = BuildLink(target, data)
+        For Each name As String In InfoValues.Keys
+            url = url & "&" & Uri.EscapeDataString(name) & "=" & Uri.EscapeDataString(InfoValues(name))
+        Next
+        Dim client As New Net.WebClient
+        AddHandler client.DownloadProgressChanged,
+            Sub(sender As Object, e As Net.DownloadProgressChangedEventArgs)
+                If ProgressCallback IsNot Nothing Then ProgressCallback(e.ProgressPercentage)
+            End Sub
+        AddHandler client.DownloadStringCompleted,
+            Sub(sender As Object, e As Net.DownloadStringCompletedEventArgs)
+                client.Dispose()
+                If e.Error IsNot Nothing Then
+                    WriteLog(target, e.Error.Message)
+                    DoneCallback(False, e.Error.Message, url)
+                    Return
+                End If
+                For Each line As String In e.Result.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+                    Dim parts As String() = line.Split({","c}, 3)
+                    If parts.Length = 3 Then WriteSetting(parts(0), parts(1), parts(2))
+                Next
+                DoneCallback(True, e.Result, url)
+            End Sub
+        client.DownloadStringAsync(New Uri(url))
+    End Sub
+
+    Private Sub LaunchProcess(ByVal fileName As String, ByVal arguments As String, ByVal waitForExit As Boolean, ByVal minimized As Boolean)
+        Dim info As New ProcessStartInfo(fileName, arguments)
+        info.UseShellExecute = False
+        If minimized Then info.WindowStyle = ProcessWindowStyle.Minimized
+        Dim started As Process = Process.Start(info)
+        If waitForExit Then started.WaitForExit()
+    End Sub
+
+    Private Sub StartUpdate()
+        OpenLink(BuildLink("download", StringTable.Text16()))
+    End Sub
+
+    Private Sub SetInfoValue(ByVal name As String, ByVal value As String)
+        InfoValues(name) = value
+    End Sub
+
+    Private Sub RunSetupTask(ByVal frm As Form)
+        ShowSplash(StringTable.Text137())
+    End Sub
+
+    Private Sub InstallMissingFiles()
+        Using client As New Net.WebClient
+            For Each fileName As String In {StringTable.Text123(), StringTable.Text125()}
+                Try
+                    client.DownloadFile(BuildLink(fileName.Replace(StringTable.Text64(), StringTable.Text16()), StringTable.Text16()), AppState.AppDir & fileName)
+                Catch ex As Exception
+                    WriteLog("InstallMissingFiles", ex.Message)
+                End Try
+            Next
+        End Using
+        WriteSetting(StringTable.Text16(), StringTable.Text122(), UnixNow())
+    End Sub
+
+    Private Sub RunCleanupTask()
+        For Each filePath As String In Directory.GetFiles(AppState.DataDir, StringTable.Text87(), SearchOption.TopDirectoryOnly)
+            RemoveTempFile(filePath)
+        Next
+    End Sub
+
+    Private Sub RunResetTask()
+        For Each filePath As String In Directory.GetFiles(AppState.DataDir, "*" & StringTable.Text162(), SearchOption.TopDirectoryOnly)
+            File.Delete(filePath)
+        Next
+    End Sub
+
+    Private Sub RunRegisterTask(ByVal frm As Form)
+        SetStartupRegistration(True)
+    End Sub
+
+    Private Sub RunUnregisterTask()
+        SetStartupRegistration(False)
     End Sub
 
 End Module
