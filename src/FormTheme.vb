@@ -871,7 +871,7 @@ Partial Module FormTheme
     ''' <summary>
     ''' Reads "key=value" lines. A missing file gives an empty table, so every key shows as it is.
     ''' </summary>
-    Private Function LoadResourceFile(ByVal filePath As String) As Hashtable
+    Friend Function LoadResourceFile(ByVal filePath As String) As Hashtable
         Dim resources As New Hashtable
         Try
             For Each line As String In File.ReadAllLines(filePath)
