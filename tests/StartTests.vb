@@ -28,4 +28,21 @@ Public Class StartTests
         Assert.Empty(Directory.GetFiles(dataDir, "*.tmp"))
         Assert.True(File.Exists(Path.Combine(dataDir, "keep.txt")))
     End Sub
+
+    ''' <summary>Under Mono a process never reports Responding, so each hang-check tick logs Text149.</summary>
+    <Fact>
+    Public Sub PlainStartRunsTheHangCheck()
+        Dim root As String = TestData.NewFolder()
+        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "AppProperties.exe") & """")
+        info.UseShellExecute = False
+        info.EnvironmentVariables("APPDATA") = root
+        info.EnvironmentVariables("HOME") = root
+
+        ' With no server the trial notice stays up, and the hang check ticks every 5 seconds.
+        Using program As Process = Process.Start(info)
+            If Not program.WaitForExit(15000) Then program.Kill()
+        End Using
+
+        Assert.Contains("Text149", File.ReadAllText(Path.Combine(root, "AppProperties", "log.txt")))
+    End Sub
 End Class
