@@ -1,23 +1,5 @@
 Imports Strings
 
-Namespace B
-    Public Module MainForm
-        Public ReadOnly Property Instance As FileSearchForm
-            Get
-                Return My.Forms.FileSearchForm
-            End Get
-        End Property
-    End Module
-
-    Public Module ProductInfo
-        Public ReadOnly Property Info As Microsoft.VisualBasic.ApplicationServices.AssemblyInfo
-            Get
-                Return My.Application.Info
-            End Get
-        End Property
-    End Module
-End Namespace
-
 Public Module AppState
     Public AppDir, DataRoot, DataDir, AppKey, MachineId As String
     Public IsSigned As Integer

@@ -182,38 +182,38 @@ Partial Module FormTheme
                 If arguments(1) = StringTable.Text94() Then RunRegisterTask(frm)
                 If arguments(1) = StringTable.Text95() Then RunUnregisterTask()
                 If arguments(1) = StringTable.Text96() Then
-                    B.MainForm.Instance.Tag = StringTable.Text96()
-                    B.MainForm.Instance.Show()
+                    My.Forms.FileSearchForm.Tag = StringTable.Text96()
+                    My.Forms.FileSearchForm.Show()
                     Return True
                 End If
                 If arguments(1) = StringTable.Text97() Then
-                    B.MainForm.Instance.Tag = StringTable.Text97()
-                    B.MainForm.Instance.Show()
+                    My.Forms.FileSearchForm.Tag = StringTable.Text97()
+                    My.Forms.FileSearchForm.Show()
                     Return True
                 End If
                 If arguments(1) = StringTable.Text98() Then
-                    B.MainForm.Instance.Tag = StringTable.Text98()
-                    B.MainForm.Instance.Show()
+                    My.Forms.FileSearchForm.Tag = StringTable.Text98()
+                    My.Forms.FileSearchForm.Show()
                     Return True
                 End If
                 If arguments(1) = StringTable.Text99() Then
-                    B.MainForm.Instance.Tag = StringTable.Text99()
-                    B.MainForm.Instance.Show()
+                    My.Forms.FileSearchForm.Tag = StringTable.Text99()
+                    My.Forms.FileSearchForm.Show()
                     Return True
                 End If
                 If arguments(1) = StringTable.Text100() Then
-                    B.MainForm.Instance.Tag = StringTable.Text100()
-                    B.MainForm.Instance.Show()
+                    My.Forms.FileSearchForm.Tag = StringTable.Text100()
+                    My.Forms.FileSearchForm.Show()
                     Return True
                 End If
                 If arguments(1) = StringTable.Text101() Then
-                    B.MainForm.Instance.Tag = StringTable.Text101()
-                    B.MainForm.Instance.Show()
+                    My.Forms.FileSearchForm.Tag = StringTable.Text101()
+                    My.Forms.FileSearchForm.Show()
                     Return True
                 End If
                 If arguments(1) = StringTable.Text102() Then
-                    B.MainForm.Instance.Tag = StringTable.Text102()
-                    B.MainForm.Instance.Show()
+                    My.Forms.FileSearchForm.Tag = StringTable.Text102()
+                    My.Forms.FileSearchForm.Show()
                     Return True
                 End If
                 If arguments(1) = StringTable.Text103() Then End
@@ -387,7 +387,7 @@ Partial Module FormTheme
     Private Function IsVersionOutdated() As Boolean
 
         Dim savedVersion As String = ReadSetting(StringTable.Text67(), StringTable.Text128(), StringTable.Text16())
-        Dim currentVersion As String = B.ProductInfo.Info.Version.Major.ToString()
+        Dim currentVersion As String = My.Application.Info.Version.Major.ToString()
 
         ' Only the major version is compared. An empty saved value never counts as outdated. For
         ' example, a saved "5" against a current 6 is outdated.
@@ -895,7 +895,7 @@ Partial Module FormTheme
 
     Private Function BuildLink(ByVal page As String, ByVal extra As String) As String
         Return SettingsKeys.ServerAddress & page & "?key=" & Uri.EscapeDataString(AppState.AppKey) & "&machine=" & Uri.EscapeDataString(AppState.MachineId) &
-            "&version=" & B.ProductInfo.Info.Version.Major & "&extra=" & Uri.EscapeDataString(extra)
+            "&version=" & My.Application.Info.Version.Major & "&extra=" & Uri.EscapeDataString(extra)
     End Function
 
     Private Sub OpenLink(ByVal url As String)

@@ -7,7 +7,7 @@ Module Program
     ''' </summary>
     Public Sub Main()
         Application.EnableVisualStyles()
-        Dim frm As Form = B.MainForm.Instance
+        Dim frm As Form = My.Forms.FileSearchForm
         Startup(frm)
         CheckMissingFiles()
         Dim arguments As String() = Environment.GetCommandLineArgs()
