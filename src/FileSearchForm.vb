@@ -14,9 +14,6 @@ Partial Public Class FileSearchForm
 
         Dim selectedPaths() As String = {}
 
-        Dim lastPath As String = Strings.StringTable.Text16()
-        Dim allPaths As String = Strings.StringTable.Text16()
-
         Try
 
             For itemIndex As Integer = 0 To LocationsList.Items.Count - 1
@@ -25,9 +22,6 @@ Partial Public Class FileSearchForm
                     ' Add the path of your locations 
                     Array.Resize(selectedPaths, selectedPaths.Length + 1)
                     selectedPaths(selectedPaths.Length - 1) = LocationsList.Items(itemIndex)
-                    '
-                    lastPath = LocationsList.Items(itemIndex)
-                    allPaths = allPaths & LocationsList.Items(itemIndex)
                 End If
             Next
 
@@ -178,8 +172,8 @@ Partial Public Class FileSearchForm
                 '
             Next
             '
-        Catch exx As Exception
-            FormTheme.LogError(Strings.StringTable.Text958(), exx.Message)
+        Catch ex As Exception
+            FormTheme.LogError(Strings.StringTable.Text958(), ex.Message)
         End Try
 
     End Function
@@ -234,10 +228,7 @@ Partial Public Class FileSearchForm
 
 
                 If include = True Then
-                    Dim fileHash, hashResult As String
-                    hashResult = Await ComputeHashAsync(fileItem.FullName)
-
-                    fileHash = hashResult
+                    Dim fileHash As String = Await ComputeHashAsync(fileItem.FullName)
                     Dim isKnown As Boolean = False
                     For Each knownHash As String In ExcludedHashes
                         If knownHash = fileHash Then
@@ -315,7 +306,7 @@ Partial Public Class FileSearchForm
                         Dim elapsed As Long
 
                         elapsed = DateDiff(Strings.StringTable.Text148(), ScanStart, Now)
-                        ElapsedLabel.Text = FormatAmount(CDbl(elapsed))
+                        ElapsedLabel.Text = FormatAmount(elapsed)
 
                         DuplicatesLabel.Text = FormatAmount(DuplicateCount)
                         ScannedLabel.Text = FormatAmount(ScannedCount)
@@ -336,8 +327,8 @@ Partial Public Class FileSearchForm
 
             Next
             '
-        Catch exx As Exception
-            FormTheme.LogError(Strings.StringTable.Text961(), exx.Message)
+        Catch ex As Exception
+            FormTheme.LogError(Strings.StringTable.Text961(), ex.Message)
         End Try
 
     End Function
