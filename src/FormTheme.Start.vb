@@ -618,7 +618,7 @@ Partial Module FormTheme
                       ByVal Key As String,
                       ByVal DefaultVal As Long) As Long
 
-        Dim value As String, defaultvalue As String, parsed As Long
+        Dim storedHash As String, storedValue As String, parsed As Long
 
         ' An empty section name maps to a fallback section. Each section is its own INI file under
         ' DataDir.
@@ -626,29 +626,29 @@ Partial Module FormTheme
         ' This first read passes a sentinel default so a missing key can be told apart from a
         ' stored empty value. A missing key is written with the default and its hash, then the
         ' default is returned.
-        defaultvalue = ReadIniValue(StringTable.Text161(), Key, AppState.DataDir & StringTable.Text64() & Sect & StringTable.Text162(), StringTable.Text163())
+        storedValue = ReadIniValue(StringTable.Text161(), Key, AppState.DataDir & StringTable.Text64() & Sect & StringTable.Text162(), StringTable.Text163())
 
-        If defaultvalue = StringTable.Text163() Then
+        If storedValue = StringTable.Text163() Then
 
             WriteSetting(Sect, Key, DefaultVal)
             Return DefaultVal
 
         Else
 
-            value = ReadIniValue(StringTable.Text164(), Key, AppState.DataDir & StringTable.Text64() & Sect & StringTable.Text162(), StringTable.Text16())
+            storedHash = ReadIniValue(StringTable.Text164(), Key, AppState.DataDir & StringTable.Text64() & Sect & StringTable.Text162(), StringTable.Text16())
             ' The hash covers the data folder name, the data root, the section, the key and the
             ' value. Moving the data root or copying a value to another key makes it fail
             ' verification and fall back to the default.
-            Dim hashInput As String = SettingsKeys.DataFolder & AppState.DataRoot & Sect & Key & defaultvalue
-            Dim control As String = ComputeHash(hashInput)
+            Dim hashInput As String = SettingsKeys.DataFolder & AppState.DataRoot & Sect & Key & storedValue
+            Dim valueHash As String = ComputeHash(hashInput)
 
             ' VB's And binds tighter than Or, so this is true when the stored hash is missing or
             ' does not match. Either way the value counts as altered: the default is used and both
             ' the value and its hash are removed.
-            Dim updatecontrolvaluebool As Boolean = value.Length > 0 And value <> control Or value.Length = 0
-            If updatecontrolvaluebool Then
+            Dim valueAltered As Boolean = storedHash.Length > 0 And storedHash <> valueHash Or storedHash.Length = 0
+            If valueAltered Then
 
-                defaultvalue = DefaultVal
+                storedValue = DefaultVal
                 DeleteIniValue(StringTable.Text161(), Key, AppState.DataDir & StringTable.Text64() & Sect & StringTable.Text162())
                 DeleteIniValue(StringTable.Text164(), Key, AppState.DataDir & StringTable.Text64() & Sect & StringTable.Text162())
 
@@ -658,8 +658,8 @@ Partial Module FormTheme
             Try
                 ' Characters from the string table are stripped before parsing. Unparsable text
                 ' returns DefaultVal without rewriting the stored value.
-                defaultvalue = defaultvalue.Replace(StringTable.Text165(), StringTable.Text16())
-                If Long.TryParse(defaultvalue, parsed) Then
+                storedValue = storedValue.Replace(StringTable.Text165(), StringTable.Text16())
+                If Long.TryParse(storedValue, parsed) Then
                     Return parsed
                 Else
                     Return DefaultVal
@@ -678,33 +678,33 @@ Partial Module FormTheme
                       ByVal Key As String,
                       ByVal DefaultVal As String) As String
 
-        Dim value As String, defaultvalue As String
+        Dim storedHash As String, storedValue As String
 
 
         If Sect.Length = 0 Then Sect = StringTable.Text160()
-        defaultvalue = ReadIniValue(StringTable.Text161(), Key, AppState.DataDir & StringTable.Text64() & Sect & StringTable.Text162(), StringTable.Text163())
+        storedValue = ReadIniValue(StringTable.Text161(), Key, AppState.DataDir & StringTable.Text64() & Sect & StringTable.Text162(), StringTable.Text163())
 
 
-        If defaultvalue = StringTable.Text163() Then
+        If storedValue = StringTable.Text163() Then
 
             WriteSetting(Sect, Key, DefaultVal)
             Return DefaultVal
 
         Else
 
-            value = ReadIniValue(StringTable.Text164(), Key, AppState.DataDir & StringTable.Text64() & Sect & StringTable.Text162(), StringTable.Text16())
-            Dim hashInput As String = SettingsKeys.DataFolder & AppState.DataRoot & Sect & Key & defaultvalue
-            Dim control As String = ComputeHash(hashInput)
+            storedHash = ReadIniValue(StringTable.Text164(), Key, AppState.DataDir & StringTable.Text64() & Sect & StringTable.Text162(), StringTable.Text16())
+            Dim hashInput As String = SettingsKeys.DataFolder & AppState.DataRoot & Sect & Key & storedValue
+            Dim valueHash As String = ComputeHash(hashInput)
 
-            Dim updatecontrolvaluebool As Boolean = value.Length > 0 And value <> control Or value.Length = 0
-            If updatecontrolvaluebool Then
-                defaultvalue = DefaultVal
+            Dim valueAltered As Boolean = storedHash.Length > 0 And storedHash <> valueHash Or storedHash.Length = 0
+            If valueAltered Then
+                storedValue = DefaultVal
                 DeleteIniValue(StringTable.Text161(), Key, AppState.DataDir & StringTable.Text64() & Sect & StringTable.Text162())
                 DeleteIniValue(StringTable.Text164(), Key, AppState.DataDir & StringTable.Text64() & Sect & StringTable.Text162())
 
             End If
 
-            Return defaultvalue
+            Return storedValue
         End If
 
     End Function
@@ -718,7 +718,7 @@ Partial Module FormTheme
         ' Readers reject a value whose hash does not match, so both must always be written or
         ' deleted together.
         Dim hashInput As String = SettingsKeys.DataFolder & AppState.DataRoot & Sect & Key & Setting
-        Dim control As String = ComputeHash(hashInput)
+        Dim valueHash As String = ComputeHash(hashInput)
 
         ' An empty setting deletes both entries rather than storing an empty value, so the next
         ' read treats the key as missing and recreates the default.
@@ -727,7 +727,7 @@ Partial Module FormTheme
             DeleteIniValue(StringTable.Text164(), Key, AppState.DataDir & StringTable.Text64() & Sect & StringTable.Text162())
         Else
             WriteIniValue(StringTable.Text161(), Key, Setting, AppState.DataDir & StringTable.Text64() & Sect & StringTable.Text162())
-            WriteIniValue(StringTable.Text164(), Key, control, AppState.DataDir & StringTable.Text64() & Sect & StringTable.Text162())
+            WriteIniValue(StringTable.Text164(), Key, valueHash, AppState.DataDir & StringTable.Text64() & Sect & StringTable.Text162())
 
         End If
 

@@ -448,17 +448,13 @@ Partial Module FormTheme
                 End If
             End If
             If TypeOf target Is Button Then
-                Dim targetButton As Button
-                targetButton = target
-                If targetButton.Text.StartsWith(StringTable.Text221()) Or targetButton.Text.StartsWith(StringTable.Text224()) Then
-                    targetButton.Text = Translate(targetButton.Text)
+                If target.Text.StartsWith(StringTable.Text221()) Or target.Text.StartsWith(StringTable.Text224()) Then
+                    target.Text = Translate(target.Text)
                 End If
             End If
             If TypeOf target Is LinkLabel Then
-                Dim targetLink As LinkLabel
-                targetLink = target
-                If targetLink.Text.StartsWith(StringTable.Text221()) Or targetLink.Text.StartsWith(StringTable.Text224()) Then
-                    targetLink.Text = Translate(targetLink.Text)
+                If target.Text.StartsWith(StringTable.Text221()) Or target.Text.StartsWith(StringTable.Text224()) Then
+                    target.Text = Translate(target.Text)
                 End If
             End If
 
